@@ -933,6 +933,29 @@ Public Class Form1
         dragStartPoint = Point.Empty
     End Sub
 
+    Private Sub dgvMappings_DragOver(sender As Object, e As DragEventArgs) Handles dgvMappings.DragOver
+        If e.Data.GetDataPresent(GetType(DataGridViewRow)) Then e.Effect = DragDropEffects.Move
+    End Sub
+
+    ''' <summary>
+    ''' Moves the dragged mapping to the row under the drop point. A drop outside the mapping rows,
+    ''' or on the dragged row itself, changes nothing.
+    ''' </summary>
+    Private Sub dgvMappings_DragDrop(sender As Object, e As DragEventArgs) Handles dgvMappings.DragDrop
+        Dim clientPoint = dgvMappings.PointToClient(New Point(e.X, e.Y))
+        Dim targetIndex = dgvMappings.HitTest(clientPoint.X, clientPoint.Y).RowIndex
+        If targetIndex >= 0 AndAlso targetIndex < midiMappings.Count AndAlso dragRowIndex < midiMappings.Count AndAlso targetIndex <> dragRowIndex Then
+            Dim moved = midiMappings(dragRowIndex)
+            midiMappings.RemoveAt(dragRowIndex)
+            midiMappings.Insert(targetIndex, moved)
+
+            dgvMappings.DataSource = Nothing
+            dgvMappings.DataSource = midiMappings
+            SetupMappingsGridColumns()
+        End If
+        dragRowIndex = -1
+    End Sub
+
     ''' <summary>
     ''' Column Names must stay equal to the property names, because visibility and the double-click
     ''' handler look columns up by these strings.
@@ -1173,6 +1196,10 @@ Public Class Form1
             Return sb.ToString().Substring(0, 16)
         End Using
     End Function
+
+    Private Sub ActivateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ActivateToolStripMenuItem.Click
+        PromptForActivation()
+    End Sub
 
     ''' <summary>
     ''' Returns True only when the entered code matches the email. Cancel or an empty field returns
