@@ -14,7 +14,6 @@
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
-#include <sys/stat.h>
 #include <time.h>
 #include <unistd.h>
 
@@ -32,7 +31,7 @@ struct midi_out_caps {
 };
 
 struct midi_in {
-    char path[4096];
+    FILE *file;
     long offset;
     midi_callback callback;
     uintptr_t instance;
@@ -76,20 +75,27 @@ unsigned int midiOutGetDevCaps(uintptr_t id, struct midi_out_caps *caps, unsigne
 
 unsigned int midiInOpen(struct midi_in **handle, uintptr_t id, midi_callback callback, uintptr_t instance, uint32_t flags)
 {
-    struct stat st;
-    FILE *file;
+    char path[4096];
     struct midi_in *port;
     (void)flags;
     if (id >= midiInGetNumDevs()) return MMSYSERR_BADDEVICEID;
     if (!(port = calloc(1, sizeof *port))) return MMSYSERR_NOMEM;
-    port_path(port->path, sizeof port->path, "in", id);
-    if ((file = fopen(port->path, "a"))) fclose(file);
-    port->offset = stat(port->path, &st) == 0 ? (long)st.st_size : 0;
+    port_path(path, sizeof path, "in", id);
+    if (!(port->file = fopen(path, "a+"))) { free(port); return MMSYSERR_NOMEM; }
+    fseek(port->file, 0, SEEK_END);
+    port->offset = ftell(port->file);
     port->callback = callback;
     port->instance = instance;
     pthread_mutex_init(&port->lock, NULL);
     *handle = port;
     return MMSYSERR_NOERROR;
+}
+
+static void free_port(struct midi_in *port)
+{
+    fclose(port->file);
+    pthread_mutex_destroy(&port->lock);
+    free(port);
 }
 
 /* Packs the first three hex bytes of a line as a real device packs a short message. */
@@ -112,14 +118,8 @@ static void *read_port(void *arg)
     struct midi_in *port = arg;
     char buffer[4096];
     for (;;) {
-        FILE *file = fopen(port->path, "r");
-        size_t length = 0;
-        if (file) {
-            fseek(file, port->offset, SEEK_SET);
-            length = fread(buffer, 1, sizeof buffer - 1, file);
-            fclose(file);
-        }
-        buffer[length] = '\0';
+        fseek(port->file, port->offset, SEEK_SET);
+        buffer[fread(buffer, 1, sizeof buffer - 1, port->file)] = '\0';
         char *line = buffer, *end;
         while ((end = strchr(line, '\n'))) {
             uint32_t message;
@@ -142,8 +142,7 @@ static void *read_port(void *arg)
         if (closed) break;
         usleep(5000);
     }
-    pthread_mutex_destroy(&port->lock);
-    free(port);
+    free_port(port);
     return NULL;
 }
 
@@ -168,10 +167,7 @@ unsigned int midiInClose(struct midi_in *port)
     int started = port->started;
     port->closed = 1;
     pthread_mutex_unlock(&port->lock);
-    if (!started) {
-        pthread_mutex_destroy(&port->lock);
-        free(port);
-    }
+    if (!started) free_port(port);
     return MMSYSERR_NOERROR;
 }
 
