@@ -124,13 +124,13 @@ Friend Module FormDriver
         Dim answered As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 20}
         AddHandler timer.Tick, Sub()
-                                   Dim dialog = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso Not answered.Contains(f))
-                                   If dialog Is Nothing Then Return
-                                   answered.Add(dialog)
-                                   seen.Add(dialog.Text)
-                                   If seen.Count = answers.Length Then timer.Dispose()
-                                   answers(seen.Count - 1)(dialog)
-                               End Sub
+            Dim dialog = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso Not answered.Contains(f))
+            If dialog Is Nothing Then Return
+            answered.Add(dialog)
+            seen.Add(dialog.Text)
+            If seen.Count = answers.Length Then timer.Dispose()
+            answers(seen.Count - 1)(dialog)
+        End Sub
         timer.Start()
         Return seen
     End Function
@@ -146,8 +146,8 @@ Friend Module FormDriver
     ''' <summary>Types a path into a file dialog's file name box and presses its button.</summary>
     Function ChooseFile(file As String, button As String) As Action(Of Form)
         Return Sub(dialog)
-                   dialog.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = file
-                   Click(button)(dialog)
-               End Sub
+            dialog.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = file
+            Click(button)(dialog)
+        End Sub
     End Function
 End Module

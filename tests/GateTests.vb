@@ -1,10 +1,10 @@
 Public Class GateTests
     Private Shared Function Fill(email As String, code As String) As Action(Of Form)
         Return Sub(dialog)
-                   Find(Of TextBox)(dialog, "txtEmail").Text = email
-                   Find(Of TextBox)(dialog, "txtActivationCode").Text = code
-                   Click("OK")(dialog)
-               End Sub
+            Find(Of TextBox)(dialog, "txtEmail").Text = email
+            Find(Of TextBox)(dialog, "txtActivationCode").Text = code
+            Click("OK")(dialog)
+        End Sub
     End Function
 
     ''' <summary>
@@ -19,16 +19,16 @@ Public Class GateTests
         ' Form1_Load ends with Application.Exit, which ends the next modal loop of its thread, so
         ' the start gets a thread of its own.
         Dim start As New Threading.Thread(Sub()
-                                              Try
-                                                  form = New Form1()
-                                                  SetMember(form, "settingsPath", TempFile("{""LicenseEmail"":""user@example.com"",""LicenseKey"":""0123456789ABCDEF""}"))
-                                                  seen = AnswerDialogs(Click("Cancel"), Click("OK"))
-                                                  CallMember(form, "Form1_Load", form, EventArgs.Empty)
-                                                  CallMember(form, "Form1_FormClosing", form, New FormClosingEventArgs(CloseReason.ApplicationExitCall, False))
-                                              Catch ex As Exception
-                                                  failure = ex
-                                              End Try
-                                          End Sub)
+            Try
+                form = New Form1()
+                SetMember(form, "settingsPath", TempFile("{""LicenseEmail"":""user@example.com"",""LicenseKey"":""0123456789ABCDEF""}"))
+                seen = AnswerDialogs(Click("Cancel"), Click("OK"))
+                CallMember(form, "Form1_Load", form, EventArgs.Empty)
+                CallMember(form, "Form1_FormClosing", form, New FormClosingEventArgs(CloseReason.ApplicationExitCall, False))
+            Catch ex As Exception
+                failure = ex
+            End Try
+        End Sub)
         start.Start()
         start.Join()
 
@@ -47,21 +47,21 @@ Public Class GateTests
     <Fact>
     Public Sub ActivateMenu_RefusesAWrongCode_AndAnEmptyField()
         BehindGate(Sub(form)
-                       SetMember(form, "licenseEmail", "user@example.com")
-                       Dim shownEmail As String = Nothing
-                       Dim seen = AnswerDialogs(Sub(dialog)
-                                                    shownEmail = Find(Of TextBox)(dialog, "txtEmail").Text
-                                                    Fill("user@example.com", "0123456789ABCDEF")(dialog)
-                                                End Sub, Click("OK"))
-                       Member(Of ToolStripMenuItem)(form, "ActivateToolStripMenuItem").PerformClick()
-                       Assert.Equal({"Activation", "Activation"}, seen)
-                       Assert.Equal("user@example.com", shownEmail)
-                       Assert.False(Member(Of Boolean)(form, "isActivated"))
+            SetMember(form, "licenseEmail", "user@example.com")
+            Dim shownEmail As String = Nothing
+            Dim seen = AnswerDialogs(Sub(dialog)
+                shownEmail = Find(Of TextBox)(dialog, "txtEmail").Text
+                Fill("user@example.com", "0123456789ABCDEF")(dialog)
+            End Sub, Click("OK"))
+            Member(Of ToolStripMenuItem)(form, "ActivateToolStripMenuItem").PerformClick()
+            Assert.Equal({"Activation", "Activation"}, seen)
+            Assert.Equal("user@example.com", shownEmail)
+            Assert.False(Member(Of Boolean)(form, "isActivated"))
 
-                       seen = AnswerDialogs(Fill("user@example.com", ""))
-                       Assert.False(CBool(CallMember(form, "PromptForActivation")))
-                       Assert.Equal({"Activation"}, seen)
-                       Assert.False(Member(Of Boolean)(form, "isActivated"))
-                   End Sub)
+            seen = AnswerDialogs(Fill("user@example.com", ""))
+            Assert.False(CBool(CallMember(form, "PromptForActivation")))
+            Assert.Equal({"Activation"}, seen)
+            Assert.False(Member(Of Boolean)(form, "isActivated"))
+        End Sub)
     End Sub
 End Class

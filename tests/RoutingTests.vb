@@ -5,13 +5,13 @@ Public Class RoutingTests
     <Fact>
     Public Sub MessageOnTheInputPort_GoesOutOnTheMappedPorts()
         BehindGate(Sub(form)
-                       File.AppendAllText(Path.Combine(StubDir, "in1"), "B0 07 64" & vbLf)
-                       Assert.True(PumpUntil(Function() PortLines("out3").Length > 0))
-                       Assert.Equal({"90 3C 7F"}, PortLines("out2"))
-                       Assert.Equal({"91 3C 7F"}, PortLines("out3"))
-                       Assert.Equal({"B0 07 64"}, Lines(form, "lstMidiInMonitor"))
-                       Assert.Equal({"Port1 (Stub MIDI Out 2): 90 3C 7F", "Port2 (Stub MIDI Out 3): 91 3C 7F"}, Lines(form, "lstMidiOutMonitor"))
-                   End Sub, TwoPorts)
+            File.AppendAllText(Path.Combine(StubDir, "in1"), "B0 07 64" & vbLf)
+            Assert.True(PumpUntil(Function() PortLines("out3").Length > 0))
+            Assert.Equal({"90 3C 7F"}, PortLines("out2"))
+            Assert.Equal({"91 3C 7F"}, PortLines("out3"))
+            Assert.Equal({"B0 07 64"}, Lines(form, "lstMidiInMonitor"))
+            Assert.Equal({"Port1 (Stub MIDI Out 2): 90 3C 7F", "Port2 (Stub MIDI Out 3): 91 3C 7F"}, Lines(form, "lstMidiOutMonitor"))
+        End Sub, TwoPorts)
     End Sub
 
     ''' <summary>
@@ -21,22 +21,22 @@ Public Class RoutingTests
     <Fact>
     Public Sub PortChoices_OpenAndCloseTheOutputs()
         BehindGate(Sub(form)
-                       Dim output1 = Member(Of ComboBox)(form, "cmbMidiOut")
-                       Assert.Equal({"(None)", "Stub MIDI Out 1", "Stub MIDI Out 2", "Stub MIDI Out 3"}, output1.Items.Cast(Of String))
-                       Assert.NotNull(Member(Of MidiOut)(form, "midiOut"))
-                       output1.SelectedIndex = 0
-                       Assert.Null(Member(Of MidiOut)(form, "midiOut"))
+            Dim output1 = Member(Of ComboBox)(form, "cmbMidiOut")
+            Assert.Equal({"(None)", "Stub MIDI Out 1", "Stub MIDI Out 2", "Stub MIDI Out 3"}, output1.Items.Cast(Of String))
+            Assert.NotNull(Member(Of MidiOut)(form, "midiOut"))
+            output1.SelectedIndex = 0
+            Assert.Null(Member(Of MidiOut)(form, "midiOut"))
 
-                       Dim third = Member(Of CheckBox)(form, "chkEnableThirdOutput")
-                       third.Checked = True
-                       Assert.True(Member(Of ComboBox)(form, "cmbMidiOut3").Visible)
-                       Assert.NotNull(Member(Of MidiOut)(form, "midiOut3"))
-                       Member(Of CheckBox)(form, "chkEnableSecondOutput").Checked = False
-                       Assert.False(third.Checked)
-                       Assert.False(Member(Of ComboBox)(form, "cmbMidiOut2").Visible)
-                       Assert.Null(Member(Of MidiOut)(form, "midiOut2"))
-                       Assert.Null(Member(Of MidiOut)(form, "midiOut3"))
-                   End Sub, TwoPorts)
+            Dim third = Member(Of CheckBox)(form, "chkEnableThirdOutput")
+            third.Checked = True
+            Assert.True(Member(Of ComboBox)(form, "cmbMidiOut3").Visible)
+            Assert.NotNull(Member(Of MidiOut)(form, "midiOut3"))
+            Member(Of CheckBox)(form, "chkEnableSecondOutput").Checked = False
+            Assert.False(third.Checked)
+            Assert.False(Member(Of ComboBox)(form, "cmbMidiOut2").Visible)
+            Assert.Null(Member(Of MidiOut)(form, "midiOut2"))
+            Assert.Null(Member(Of MidiOut)(form, "midiOut3"))
+        End Sub, TwoPorts)
     End Sub
 
     ''' <summary>Closing the window releases the ports: no handle to the port files stays open.</summary>
@@ -49,10 +49,10 @@ Public Class RoutingTests
                 Return length > 0 AndAlso Text.Encoding.UTF8.GetString(target, 0, length).StartsWith(StubDir & "/")
             End Function)
         BehindGate(Sub(form)
-                       Assert.NotEqual(0, openPortFiles())
-                       form.Close()
-                       Assert.True(PumpUntil(Function() openPortFiles() = 0))
-                   End Sub, TwoPorts)
+            Assert.NotEqual(0, openPortFiles())
+            form.Close()
+            Assert.True(PumpUntil(Function() openPortFiles() = 0))
+        End Sub, TwoPorts)
     End Sub
 
     Private Declare Ansi Function readlink Lib "libc" (path As String, buffer As Byte(), size As Integer) As Integer
@@ -92,16 +92,16 @@ Public Class RoutingTests
     <Fact>
     Public Sub FaderBehaviours_DecideWhichMatchesSend()
         BehindGate(Sub(form)
-                       For Each test In {("Up", "0A 0C 0E 10", 2), ("Up", "10 0E 0C", 0), ("Down", "10 0E 0C 0A", 2), ("Down", "0A 0C 0E", 0), ("Button", "0A 0A 0A", 3), ("Info", "0A 0A 0A", 3)}
-                           Mappings(form).Clear()
-                           Mappings(form).Add(Row("B0 07 00", "90 3C 7F", test.Item1))
-                           Member(Of ListBox)(form, "lstMidiOutMonitor").Items.Clear()
-                           For Each value In test.Item2.Split(" "c)
-                               Receive(form, "B0 07 " & value)
-                           Next
-                           Assert.True(test.Item3 = Sent(form).Length, test.Item1 & " " & test.Item2)
-                       Next
-                   End Sub)
+            For Each test In {("Up", "0A 0C 0E 10", 2), ("Up", "10 0E 0C", 0), ("Down", "10 0E 0C 0A", 2), ("Down", "0A 0C 0E", 0), ("Button", "0A 0A 0A", 3), ("Info", "0A 0A 0A", 3)}
+                Mappings(form).Clear()
+                Mappings(form).Add(Row("B0 07 00", "90 3C 7F", test.Item1))
+                Member(Of ListBox)(form, "lstMidiOutMonitor").Items.Clear()
+                For Each value In test.Item2.Split(" "c)
+                    Receive(form, "B0 07 " & value)
+                Next
+                Assert.True(test.Item3 = Sent(form).Length, test.Item1 & " " & test.Item2)
+            Next
+        End Sub)
     End Sub
 
     ''' <summary>
@@ -111,12 +111,12 @@ Public Class RoutingTests
     <Fact>
     Public Sub MatchedRow_SendsItsContinuationRows_AndAPortSkipsARepeat()
         BehindGate(Sub(form)
-                       Mappings(form).AddRange({Row("B0 07 00", "90 01 7F"), Row("", "90 02 7F"), Row("", "90 03 7F"), Row("B0 08 00", "90 04 7F"), Row("B0 08 00", "90 04 7F")})
-                       Receive(form, "B0 07 40")
-                       Assert.Equal({"90 01 7F", "90 02 7F", "90 03 7F"}, PortLines("out2"))
-                       Receive(form, "B0 08 40")
-                       Receive(form, "B0 08 41")
-                       Assert.Equal({"90 01 7F", "90 02 7F", "90 03 7F", "90 04 7F"}, PortLines("out2"))
-                   End Sub, "{""MidiOutPortName"":""Stub MIDI Out 2""}")
+            Mappings(form).AddRange({Row("B0 07 00", "90 01 7F"), Row("", "90 02 7F"), Row("", "90 03 7F"), Row("B0 08 00", "90 04 7F"), Row("B0 08 00", "90 04 7F")})
+            Receive(form, "B0 07 40")
+            Assert.Equal({"90 01 7F", "90 02 7F", "90 03 7F"}, PortLines("out2"))
+            Receive(form, "B0 08 40")
+            Receive(form, "B0 08 41")
+            Assert.Equal({"90 01 7F", "90 02 7F", "90 03 7F", "90 04 7F"}, PortLines("out2"))
+        End Sub, "{""MidiOutPortName"":""Stub MIDI Out 2""}")
     End Sub
 End Class
