@@ -8,6 +8,9 @@ Friend Module FormDriver
     Private Const Members As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     ''' <summary>The stand-in's hardware folder (stubs/winmm), where in1 and out1..out3 live.</summary>
+    ''' <summary>Answers not yet given when a test ends are dropped with its window.</summary>
+    Private ReadOnly answering As New List(Of Timer)
+
     Friend ReadOnly StubDir As String = Path.GetFullPath(If(Environment.GetEnvironmentVariable("MIDI_STUB_DIR"), "."))
 
     ''' <summary>Form1 whose Load, and with it the licence gate, never runs.</summary>
@@ -40,6 +43,8 @@ Friend Module FormDriver
         Try
             test(form)
         Finally
+            answering.ForEach(Sub(timer) timer.Dispose())
+            answering.Clear()
             If Not form.IsDisposed Then form.Close()
         End Try
     End Sub
@@ -132,6 +137,7 @@ Friend Module FormDriver
             answers(seen.Count - 1)(dialog)
         End Sub
         timer.Start()
+        answering.Add(timer)
         Return seen
     End Function
 
