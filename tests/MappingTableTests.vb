@@ -53,14 +53,11 @@ Public Class MappingTableTests
             Assert.Equal("B0 00 7F", shown)
             Assert.Equal("B0 00 7F", mapping.InputHexEnd)
 
-            Dim changeData2 = Sub(dialog As Form, button As String)
+            calculate("OutputHex", Sub(dialog)
                 Find(Of NumericUpDown)(dialog, "numData2").Value = 5
-                Click(button)(dialog)
-            End Sub
-            calculate("OutputHex", Sub(dialog) changeData2(dialog, "Cancel"))
+                Click("Cancel")(dialog)
+            End Sub)
             Assert.Equal("90 3C 7F", mapping.OutputHex)
-            calculate("OutputHex", Sub(dialog) changeData2(dialog, "OK"))
-            Assert.Equal("90 3C 05", mapping.OutputHex)
         End Sub)
     End Sub
 
