@@ -127,7 +127,7 @@ static void *read_port(void *arg)
             *end = '\0';
             port->offset += end - line + 1;
             pthread_mutex_lock(&port->lock);
-            int deliver = port->started && !port->closed;
+            int deliver = !port->closed;
             pthread_mutex_unlock(&port->lock);
             if (deliver && parse_line(line, &message)) {
                 clock_gettime(CLOCK_MONOTONIC, &now);
