@@ -7,10 +7,10 @@
 Friend Module FormDriver
     Private Const Members As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
-    ''' <summary>The stand-in's hardware folder (stubs/winmm), where in1 and out1..out3 live.</summary>
     ''' <summary>Answers not yet given when a test ends are dropped with its window.</summary>
     Private ReadOnly answering As New List(Of Timer)
 
+    ''' <summary>The stand-in's hardware folder (stubs/winmm), where in1 and out1..out3 live.</summary>
     Friend ReadOnly StubDir As String = Path.GetFullPath(If(Environment.GetEnvironmentVariable("MIDI_STUB_DIR"), "."))
 
     ''' <summary>Form1 whose Load, and with it the licence gate, never runs.</summary>
