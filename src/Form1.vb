@@ -942,6 +942,7 @@ Public Class Form1
     ''' or on the dragged row itself, changes nothing.
     ''' </summary>
     Private Sub dgvMappings_DragDrop(sender As Object, e As DragEventArgs) Handles dgvMappings.DragDrop
+        dgvMappings.EndEdit()
         Dim clientPoint = dgvMappings.PointToClient(New Point(e.X, e.Y))
         Dim targetIndex = dgvMappings.HitTest(clientPoint.X, clientPoint.Y).RowIndex
         If targetIndex >= 0 AndAlso targetIndex < midiMappings.Count AndAlso dragRowIndex < midiMappings.Count AndAlso targetIndex <> dragRowIndex Then

@@ -63,7 +63,8 @@ Public Class MappingTableTests
 
     ''' <summary>
     ''' Dragging a row onto another moves it there, down or up, and routing follows the new order; a
-    ''' drop outside the rows changes nothing.
+    ''' drop outside the rows changes nothing; a dragged current row whose editor is open leaves
+    ''' every other row's values as they were.
     ''' </summary>
     <Fact>
     Public Sub DraggingARowOntoAnother_MovesIt()
@@ -97,6 +98,12 @@ Public Class MappingTableTests
             Assert.Equal({b, a, c}, Mappings(form))
             drag(0, New Point(grid.Width \ 2, grid.Height - 5))
             Assert.Equal({b, a, c}, Mappings(form))
+
+            grid.CurrentCell = grid.Rows(2).Cells(0)
+            grid.BeginEdit(False)
+            drag(2, centreOf(0))
+            Assert.Equal({c, b, a}, Mappings(form))
+            Assert.Equal({"B0 08 00", "", "B0 07 00"}, Mappings(form).Select(Function(m) m.InputHexStart))
         End Sub)
     End Sub
 End Class
