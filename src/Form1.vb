@@ -100,7 +100,7 @@ Public Class Form1
             Application.Exit()
             Return
         End If
-        If cmbMidiOut.Items.Count = 0 Then
+        If cmbMidiOut.Items.Count <= 1 Then
             MessageBox.Show("No MIDI output ports available. The program will now close.", "Critical Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Application.Exit()
             Return
@@ -270,9 +270,6 @@ Public Class Form1
             ' lastOutputHex changes only after a successful send, so a failed or closed port
             ' retries next time. The port 1 monitor line is written even when no port is open.
             If lastOutputHex Is Nothing OrElse lastOutputHex <> outputHexReal Then
-                ' The untrimmed text is passed, but Split with RemoveEmptyEntries ignores the
-                ' outer spaces, so the result matches outputHexReal.
-                Dim shortMsg = HexStringToShortMessage(mapping.OutputHex)
                 Me.lstMidiOutMonitor.Invoke(New Action(Sub()
                                                            Me.lstMidiOutMonitor.Items.Add($"Port1 ({Me.cmbMidiOut.Text}): {outputHexReal}")
                                                            Me.lstMidiOutMonitor.TopIndex = Me.lstMidiOutMonitor.Items.Count - 1
@@ -282,6 +279,9 @@ Public Class Form1
                                                        End Sub))
                 If midiOut IsNot Nothing Then
                     Try
+                        ' The untrimmed text is passed, but Split with RemoveEmptyEntries ignores the
+                        ' outer spaces, so the result matches outputHexReal.
+                        Dim shortMsg = HexStringToShortMessage(mapping.OutputHex)
                         midiOut.Send(shortMsg)
                         lastOutputHex = outputHexReal
                     Catch ex As Exception
@@ -296,9 +296,9 @@ Public Class Form1
             Dim playoutHexReal As String = mapping.PlayoutHex.ToUpperInvariant().Trim()
             ' Ports 2 and 3 only write a monitor line after the send succeeds.
             If lastPlayoutHex Is Nothing OrElse lastPlayoutHex <> playoutHexReal Then
-                Dim shortMsg2 = HexStringToShortMessage(playoutHexReal)
                 If midiOut2 IsNot Nothing Then
                     Try
+                        Dim shortMsg2 = HexStringToShortMessage(playoutHexReal)
                         midiOut2.Send(shortMsg2)
                         lastPlayoutHex = playoutHexReal
                         Me.lstMidiOutMonitor.Invoke(New Action(Sub()
@@ -317,9 +317,9 @@ Public Class Form1
         If Not String.IsNullOrWhiteSpace(mapping.PlayoutHex3) Then
             Dim playoutHexReal3 = mapping.PlayoutHex3.ToUpperInvariant().Trim()
             If lastPlayoutHex3 Is Nothing OrElse lastPlayoutHex3 <> playoutHexReal3 Then
-                Dim shortMsg3 = HexStringToShortMessage(playoutHexReal3)
                 If midiOut3 IsNot Nothing Then
                     Try
+                        Dim shortMsg3 = HexStringToShortMessage(playoutHexReal3)
                         midiOut3.Send(shortMsg3)
                         lastPlayoutHex3 = playoutHexReal3
                         Me.lstMidiOutMonitor.Invoke(New Action(Sub()
@@ -367,7 +367,7 @@ Public Class Form1
     Private Function MatchesMapping(msg As MidiEvent, mapping As MidiMapping) As Boolean
         Dim hexStr As String = MidiEventToHexString(msg, 3).ToUpperInvariant().Trim()
         Dim startParts = mapping.InputHexStart.ToUpperInvariant().Trim().Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-        Dim endParts = mapping.InputHexEnd.ToUpperInvariant().Trim().Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+        Dim endParts = If(mapping.InputHexEnd, "").ToUpperInvariant().Trim().Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         Dim msgParts = hexStr.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
 
         If startParts.Length <> 3 Or endParts.Length <> 3 Or msgParts.Length <> 3 Then
@@ -378,14 +378,19 @@ Public Class Form1
         If startParts(0) <> msgParts(0) OrElse startParts(1) <> msgParts(1) Then Return False
 
         ' Convert.ToInt32 throws FormatException on text that is not hex.
-        Dim val As Integer = Convert.ToInt32(msgParts(2), 16)
-        Dim startVal As Integer = Convert.ToInt32(startParts(2), 16)
-        ' Only data2 forms the range. The end's status and data1 bytes are ignored. Start "B0 07
-        ' 10" with end "B0 07 20" matches values 16 to 32.
-        Dim endVal As Integer = Convert.ToInt32(endParts(2), 16)
+        ' A start or end that is not hex matches nothing.
+        Try
+            Dim val As Integer = Convert.ToInt32(msgParts(2), 16)
+            Dim startVal As Integer = Convert.ToInt32(startParts(2), 16)
+            ' Only data2 forms the range. The end's status and data1 bytes are ignored. Start "B0 07
+            ' 10" with end "B0 07 20" matches values 16 to 32.
+            Dim endVal As Integer = Convert.ToInt32(endParts(2), 16)
 
-        ' RANGE LOGIC: value must lie between start and end (inclusive)
-        Return (val >= startVal AndAlso val <= endVal)
+            ' RANGE LOGIC: value must lie between start and end (inclusive)
+            Return (val >= startVal AndAlso val <= endVal)
+        Catch ex As FormatException
+            Return False
+        End Try
     End Function
 
 
@@ -547,7 +552,11 @@ Public Class Form1
         Dim settings As AppSettings = Nothing
         If File.Exists(filePath) Then
             Dim json = File.ReadAllText(filePath)
-            settings = JsonConvert.DeserializeObject(Of AppSettings)(json)
+            ' A file that is not settings JSON is taken as no valid settings.
+            Try
+                settings = JsonConvert.DeserializeObject(Of AppSettings)(json)
+            Catch ex As JsonException
+            End Try
             If settings IsNot Nothing Then
                 ' --- All your port matching and UI setting logic ---
                 midiMappings = If(settings.Mappings, New List(Of MidiMapping))
@@ -712,14 +721,19 @@ Public Class Form1
         ' Dispose of the old MidiIn instance (if any)
         If midiIn IsNot Nothing Then midiIn.Dispose()
 
-        ' Create a new MidiIn instance with the selected device
-        midiIn = New MidiIn(cmbMidiIn.SelectedIndex)
+        Try
+            ' Create a new MidiIn instance with the selected device
+            midiIn = New MidiIn(cmbMidiIn.SelectedIndex)
 
-        ' Attach the event handler (only once per instance)
-        AddHandler midiIn.MessageReceived, AddressOf MidiIn_MessageReceived
+            ' Attach the event handler (only once per instance)
+            AddHandler midiIn.MessageReceived, AddressOf MidiIn_MessageReceived
 
-        ' Start receiving messages
-        midiIn.Start()
+            ' Start receiving messages
+            midiIn.Start()
+        Catch ex As NAudio.MmException
+            MessageBox.Show("Could not open MIDI input device: " & ex.Message, "MIDI Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            midiIn = Nothing
+        End Try
     End Sub
 
 
@@ -740,8 +754,12 @@ Public Class Form1
             midiOut.Dispose()
             midiOut = Nothing
         End If
-        ' Subtract 1 to account for "(None)" at index 0
-        midiOut = New MidiOut(cmbMidiOut.SelectedIndex - 1)
+        Try
+            ' Subtract 1 to account for "(None)" at index 0
+            midiOut = New MidiOut(cmbMidiOut.SelectedIndex - 1)
+        Catch ex As NAudio.MmException
+            MessageBox.Show("Could not open MIDI output device: " & ex.Message, "MIDI Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
 
     End Sub
 
@@ -753,9 +771,13 @@ Public Class Form1
             midiOut2.Dispose()
             midiOut2 = Nothing
         End If
-        If cmbMidiOut2.SelectedIndex >= 0 Then
-            midiOut2 = New MidiOut(cmbMidiOut2.SelectedIndex)
-        End If
+        Try
+            If cmbMidiOut2.SelectedIndex >= 0 Then
+                midiOut2 = New MidiOut(cmbMidiOut2.SelectedIndex)
+            End If
+        Catch ex As NAudio.MmException
+            Exit Sub
+        End Try
     End Sub
 
     Private Sub cmbMidiOut3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbMidiOut3.SelectedIndexChanged
@@ -818,12 +840,12 @@ Public Class Form1
             If midiOut2 IsNot Nothing Then
                 midiOut2.Dispose()
                 midiOut2 = Nothing
-                cmbMidiOut2.Visible = False
-                Label5.Visible = False
-                ' Unchecking raises chkEnableThirdOutput_CheckedChanged, which closes port 3.
-                chkEnableThirdOutput.Checked = False
-                chkEnableThirdOutput.Visible = False
             End If
+            cmbMidiOut2.Visible = False
+            Label5.Visible = False
+            ' Unchecking raises chkEnableThirdOutput_CheckedChanged, which closes port 3.
+            chkEnableThirdOutput.Checked = False
+            chkEnableThirdOutput.Visible = False
 
         End If
     End Sub

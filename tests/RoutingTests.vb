@@ -16,7 +16,8 @@ Public Class RoutingTests
 
     ''' <summary>
     ''' Output 1 lists "(None)" before the ports and closes on it; output 3 opens only with output 2,
-    ''' and disabling output 2 closes and unchecks both.
+    ''' and disabling output 2 closes and unchecks both. A port listed at start and gone since stays
+    ''' closed: the input and output 1 say so in "MIDI Error".
     ''' </summary>
     <Fact>
     Public Sub PortChoices_OpenAndCloseTheOutputs()
@@ -36,6 +37,20 @@ Public Class RoutingTests
             Assert.False(Member(Of ComboBox)(form, "cmbMidiOut2").Visible)
             Assert.Null(Member(Of MidiOut)(form, "midiOut2"))
             Assert.Null(Member(Of MidiOut)(form, "midiOut3"))
+
+            Dim seen = AnswerDialogs(Click("OK"), Click("OK"))
+            Dim input = Member(Of ComboBox)(form, "cmbMidiIn")
+            input.Items.Add("Stub MIDI In 2")
+            input.SelectedIndex = 1
+            output1.Items.Add("Stub MIDI Out 4")
+            output1.SelectedIndex = 4
+            Dim output2 = Member(Of ComboBox)(form, "cmbMidiOut2")
+            output2.Items.Add("Stub MIDI Out 4")
+            output2.SelectedIndex = 3
+            Assert.Equal({"MIDI Error", "MIDI Error"}, seen)
+            Assert.Null(Member(Of MidiIn)(form, "midiIn"))
+            Assert.Null(Member(Of MidiOut)(form, "midiOut"))
+            Assert.Null(Member(Of MidiOut)(form, "midiOut2"))
         End Sub, TwoPorts)
     End Sub
 
@@ -69,6 +84,11 @@ Public Class RoutingTests
             Assert.False(matches("B0 07 21"))
             Assert.False(matches("B1 07 18"))
             Assert.False(matches("B0 08 18"))
+            ' An end left empty or not hex matches nothing.
+            mapping.InputHexEnd = Nothing
+            Assert.False(matches("B0 07 18"))
+            mapping.InputHexEnd = "B0 07 2G"
+            Assert.False(matches("B0 07 18"))
             mapping.InputHexStart = "B0 07"
             Assert.False(matches("B0 07 18"))
         End Using
@@ -106,7 +126,7 @@ Public Class RoutingTests
 
     ''' <summary>
     ''' A matched row sends the blank-start rows below it up to the next row with a start, and a port
-    ''' skips a repeat of the last hex it sent.
+    ''' skips a repeat of the last hex it sent; an output that is not hex is not sent.
     ''' </summary>
     <Fact>
     Public Sub MatchedRow_SendsItsContinuationRows_AndAPortSkipsARepeat()
@@ -117,6 +137,9 @@ Public Class RoutingTests
             Receive(form, "B0 08 40")
             Receive(form, "B0 08 41")
             Assert.Equal({"90 01 7F", "90 02 7F", "90 03 7F", "90 04 7F"}, PortLines("out2"))
+            Mappings(form).Add(Row("B0 09 00", "90 3C XY"))
+            Receive(form, "B0 09 40")
+            Assert.Equal(4, PortLines("out2").Length)
         End Sub, "{""MidiOutPortName"":""Stub MIDI Out 2""}")
     End Sub
 End Class

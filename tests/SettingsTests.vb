@@ -3,7 +3,8 @@ Public Class SettingsTests
 
     ''' <summary>
     ''' LoadSettings takes the mappings, an unknown FaderBehavior as Info, the ports by name (trimmed,
-    ''' any case; an unknown name gives the first port) and the options.
+    ''' any case; an unknown name gives the first port) and the options; a file that is not settings
+    ''' JSON gives no mappings.
     ''' </summary>
     <Fact>
     Public Sub LoadSettings_ReadsMappingsPortsAndOptions()
@@ -13,6 +14,8 @@ Public Class SettingsTests
             Assert.Equal({"Stub MIDI In 1", "Stub MIDI Out 2", "Stub MIDI Out 1", "Stub MIDI Out 3"}, {"cmbMidiIn", "cmbMidiOut", "cmbMidiOut2", "cmbMidiOut3"}.Select(Function(combo) Member(Of ComboBox)(form, combo).SelectedItem))
             Assert.True(Member(Of CheckBox)(form, "minimized1").Checked)
             Assert.True(Member(Of CheckBox)(form, "chkEnableThirdOutput").Checked)
+            CallMember(form, "LoadSettings", TempFile("{""Mappings"":[{"))
+            Assert.Empty(Mappings(form))
         End Sub, Saved)
     End Sub
 

@@ -19,6 +19,7 @@
 
 #define MMSYSERR_NOERROR 0
 #define MMSYSERR_BADDEVICEID 2
+#define MMSYSERR_INVALHANDLE 5
 #define MMSYSERR_NOMEM 7
 #define MIM_DATA 0x3C3
 
@@ -161,8 +162,10 @@ unsigned int midiInStart(struct midi_in *port)
     return MMSYSERR_NOERROR;
 }
 
+/* NAudio's finalizers close the handle of a port whose open failed: a null handle, refused. */
 unsigned int midiInClose(struct midi_in *port)
 {
+    if (!port) return MMSYSERR_INVALHANDLE;
     pthread_mutex_lock(&port->lock);
     int started = port->started;
     port->closed = 1;
@@ -190,6 +193,7 @@ unsigned int midiOutShortMsg(FILE *port, uint32_t message)
 
 unsigned int midiOutClose(FILE *port)
 {
+    if (!port) return MMSYSERR_INVALHANDLE;
     fclose(port);
     return MMSYSERR_NOERROR;
 }
