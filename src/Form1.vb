@@ -36,7 +36,6 @@ Public Class Form1
 
 
 
-    ' At the top of Form1 class (fields)
     Private licenseEmail As String = ""
     Private licenseKey As String = ""
     Private isActivated As Boolean = False
@@ -94,7 +93,7 @@ Public Class Form1
             End If
         End If
         ' If activated (from settings or prompt), continue loading...
-        ' 1. Sanity/critical device checks
+        ' Sanity/critical device checks
         If cmbMidiIn.Items.Count = 0 Then
             MessageBox.Show("No MIDI input ports available. The program will now close.", "Critical Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Application.Exit()
@@ -137,7 +136,7 @@ Public Class Form1
         chkEnableSecondOutput_CheckedChanged(Nothing, Nothing)
         chkEnableThirdOutput_CheckedChanged(Nothing, Nothing)
 
-        ' 4. Initialize MIDI In
+        ' Initialize MIDI In
         Try
             If midiIn IsNot Nothing Then midiIn.Dispose()
             ' Falls back to device 0 when nothing is selected.
@@ -558,7 +557,6 @@ Public Class Form1
             Catch ex As JsonException
             End Try
             If settings IsNot Nothing Then
-                ' --- All your port matching and UI setting logic ---
                 midiMappings = If(settings.Mappings, New List(Of MidiMapping))
                 ' During Form1_Load this opens the input device. It is then disposed and reopened
                 ' by the MidiIn setup after activation.
