@@ -839,7 +839,6 @@ Public Class Form1
                 midiOut2.Dispose()
                 midiOut2 = Nothing
             End If
-            cmbMidiOut2.Visible = False
             Label5.Visible = False
             ' Unchecking raises chkEnableThirdOutput_CheckedChanged, which closes port 3.
             chkEnableThirdOutput.Checked = False
