@@ -188,8 +188,7 @@ Public Class Form1
                                                   End While
                                                   Me.lstMidiInMonitor.Items.Add(MidiEventToHexString(msg, 3))
                                                   ' AFTER Items.Add
-                                                  Dim lastIndex As Integer = Math.Max(0, Me.lstMidiInMonitor.Items.Count - 1)
-                                                  Me.lstMidiInMonitor.TopIndex = lastIndex
+                                                  Me.lstMidiInMonitor.TopIndex = Math.Max(0, Me.lstMidiInMonitor.Items.Count - 1)
                                               End Sub))
 
         ' Every mapping is tested, so one incoming message can fire several rows whose ranges
@@ -280,8 +279,7 @@ Public Class Form1
                     Try
                         ' The untrimmed text is passed, but Split with RemoveEmptyEntries ignores the
                         ' outer spaces, so the result matches outputHexReal.
-                        Dim shortMsg = HexStringToShortMessage(mapping.OutputHex)
-                        midiOut.Send(shortMsg)
+                        midiOut.Send(HexStringToShortMessage(mapping.OutputHex))
                         lastOutputHex = outputHexReal
                     Catch ex As Exception
                         ' handle send error (optional)
@@ -297,8 +295,7 @@ Public Class Form1
             If lastPlayoutHex Is Nothing OrElse lastPlayoutHex <> playoutHexReal Then
                 If midiOut2 IsNot Nothing Then
                     Try
-                        Dim shortMsg2 = HexStringToShortMessage(playoutHexReal)
-                        midiOut2.Send(shortMsg2)
+                        midiOut2.Send(HexStringToShortMessage(playoutHexReal))
                         lastPlayoutHex = playoutHexReal
                         Me.lstMidiOutMonitor.Invoke(New Action(Sub()
                                                                    Me.lstMidiOutMonitor.Items.Add($"Port2 ({Me.cmbMidiOut2.Text}): {playoutHexReal}")
@@ -318,8 +315,7 @@ Public Class Form1
             If lastPlayoutHex3 Is Nothing OrElse lastPlayoutHex3 <> playoutHexReal3 Then
                 If midiOut3 IsNot Nothing Then
                     Try
-                        Dim shortMsg3 = HexStringToShortMessage(playoutHexReal3)
-                        midiOut3.Send(shortMsg3)
+                        midiOut3.Send(HexStringToShortMessage(playoutHexReal3))
                         lastPlayoutHex3 = playoutHexReal3
                         Me.lstMidiOutMonitor.Invoke(New Action(Sub()
                                                                    Me.lstMidiOutMonitor.Items.Add($"Port3 ({Me.cmbMidiOut3.Text}): {playoutHexReal3}")
